@@ -371,7 +371,7 @@ Public Class DistribuicaoDFeMonitor
         Return String.Format(CultureInfo.InvariantCulture, "Consulta retornou cStat={0}. Motivo: {1}. Nova tentativa recomendada apos {2:dd/MM/yyyy HH:mm:ss}.", cStat, motivo, estado.ProximaConsultaPermitidaEm.LocalDateTime)
     End Function
 
-    Private Shared Function CalcularQuantidadePendenteEstimada(ultNsu As String, maxNsu As String) As Integer
+    Friend Shared Function CalcularQuantidadePendenteEstimada(ultNsu As String, maxNsu As String) As Integer
         Dim nsuAtual As Long
         Dim nsuMaximo As Long
 

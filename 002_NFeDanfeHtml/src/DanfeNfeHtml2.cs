@@ -631,9 +631,9 @@ namespace NFe.Danfe.Html
             // full length.
             dictionaryReplace["[nome]"] = Codificar(Utils.Truncar(produto.Descricao, 120));
             dictionaryReplace["[ncm]"] = Codificar(produto.Ncm);
-            dictionaryReplace["[cst]"] = Codificar(produto.Cfop);
-            dictionaryReplace["[cfop]"] = Codificar(produto.Unidade);
-            dictionaryReplace["[und]"] = Utils.FormatarNumero(produto.ValorUnitario);
+            dictionaryReplace["[cst]"] = Codificar(produto.Cst);
+            dictionaryReplace["[cfop]"] = Codificar(produto.Cfop);
+            dictionaryReplace["[und]"] = Codificar(produto.Unidade);
             dictionaryReplace["[qtd]"] = Utils.FormatarNumeroQuantidadeDanfe(produto.Quantidade);
             dictionaryReplace["[valorUnit]"] = Utils.FormatarNumero(produto.ValorUnitario);
             dictionaryReplace["[valorTot]"] = Utils.FormatarNumero(produto.ValorTotal);

@@ -896,11 +896,12 @@ Public Class DanfeHtmlService
     End Sub
 
     ''' <summary>
-    ''' Returns the first existing path, trying 32-bit Edge, then 64-bit Edge, then Chrome. It
-    ''' returns Nothing when none is installed.
+    ''' Returns the first existing path, trying the appSettings key NavegadorPdf when it is set,
+    ''' then 32-bit Edge, then 64-bit Edge, then Chrome. It returns Nothing when none is installed.
     ''' </summary>
     Private Function LocalizarNavegadorHeadless() As String
         Dim candidatos = {
+            System.Configuration.ConfigurationManager.AppSettings("NavegadorPdf"),
             "C:\Program Files (x86)\Microsoft\Edge\Application\msedge.exe",
             "C:\Program Files\Microsoft\Edge\Application\msedge.exe",
             "C:\Program Files\Google\Chrome\Application\chrome.exe"

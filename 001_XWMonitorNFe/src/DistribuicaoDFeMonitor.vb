@@ -91,7 +91,11 @@ Public Class DistribuicaoDFeMonitor
         ' This sets the protocol for the whole process, not only this request.
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-        Dim request = CType(WebRequest.Create(If(_config.Homologacao, HomologacaoUrl, ProducaoUrl)), HttpWebRequest)
+        ' The appSettings key NFeDistribuicaoDFeUrl, when set, replaces the official address.
+        Dim url = System.Configuration.ConfigurationManager.AppSettings("NFeDistribuicaoDFeUrl")
+        If String.IsNullOrWhiteSpace(url) Then url = If(_config.Homologacao, HomologacaoUrl, ProducaoUrl)
+        Dim request = CType(WebRequest.Create(url), HttpWebRequest)
+        If Not String.IsNullOrWhiteSpace(_config.ProxyServidor) Then request.Proxy = CriarProxy()
         request.Method = "POST"
         request.ContentType = $"application/soap+xml; charset=utf-8; action=""{SoapAction}"""
         request.ClientCertificates.Add(certificado)
@@ -128,6 +132,19 @@ Public Class DistribuicaoDFeMonitor
                 End Using
             End Using
         End Try
+    End Function
+
+    ''' <summary>
+    ''' A port that is not a number leaves the one the server text names, or the default.
+    ''' </summary>
+    Private Function CriarProxy() As WebProxy
+        Dim porta As Integer
+        Dim proxy = If(Integer.TryParse(_config.ProxyPorta, porta), New WebProxy(_config.ProxyServidor, porta), New WebProxy(_config.ProxyServidor))
+        If Not String.IsNullOrWhiteSpace(_config.ProxyUsuario) Then
+            proxy.Credentials = New NetworkCredential(_config.ProxyUsuario, _config.ProxySenha)
+        End If
+
+        Return proxy
     End Function
 
     Private Function ProcessarResposta(responseXml As String, previousState As MonitorState) As ConsultaMonitorResultado

@@ -974,6 +974,10 @@ Public Class Form1
         config.IntervaloComNovidade = TimeSpan.FromMinutes(_settings.IntervaloComNovidadeMinutos)
         config.IntervaloSemNovidade = TimeSpan.FromMinutes(_settings.IntervaloSemNovidadeMinutos)
         config.IntervaloErro = TimeSpan.FromMinutes(_settings.IntervaloErroMinutos)
+        config.ProxyServidor = _settings.ProxyServidor
+        config.ProxyPorta = _settings.ProxyPorta
+        config.ProxyUsuario = _settings.ProxyUsuario
+        config.ProxySenha = _settings.ProxySenha
         Return config
     End Function
 

@@ -12,6 +12,10 @@ Public Class MonitorConfig
     Public Property IntervaloErro As TimeSpan = TimeSpan.FromMinutes(15)
     Public Property DiretorioBase As String
     Public Property DiretorioDownload As String
+    Public Property ProxyServidor As String
+    Public Property ProxyPorta As String
+    Public Property ProxyUsuario As String
+    Public Property ProxySenha As String
 
     ''' <summary>
     ''' Blank base folder falls back to the monitor's default folder; each CNPJ gets its own

@@ -171,16 +171,19 @@ Public Class MonitorAppSettings
     End Sub
 
     Public Sub MigrarDestinatarioLegadoSeExistir()
+        ' Taken before NormalizarDestinatarios, which clears the top-level fields while the list is
+        ' empty.
+        Dim legado As New MonitorDestinatarioConfig With {
+            .Cnpj = NormalizarCnpj(Cnpj),
+            .RazaoSocial = RazaoSocial,
+            .Uf = Uf
+        }
         NormalizarDestinatarios()
 
         ' Migrates the top-level fields only when no recipients exist. The new entry has no
         ' thumbprint, so it shows "Automatico".
-        If Destinatarios.Count = 0 AndAlso Not String.IsNullOrWhiteSpace(NormalizarCnpj(Cnpj)) Then
-            Destinatarios.Add(New MonitorDestinatarioConfig With {
-                .Cnpj = NormalizarCnpj(Cnpj),
-                .RazaoSocial = RazaoSocial,
-                .Uf = Uf
-            })
+        If Destinatarios.Count = 0 AndAlso Not String.IsNullOrWhiteSpace(legado.Cnpj) Then
+            Destinatarios.Add(legado)
         End If
 
         ' This second pass selects the migrated entry.

@@ -105,8 +105,11 @@ Public MustInherit Class TesteDoPrograma
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A private WithEvents field of the form, which VB keeps behind a property of that name.
+    ''' </summary>
     Protected Shared Function Campo(Of T)(objeto As Object, nome As String) As T
-        Return DirectCast(objeto.GetType().GetField(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objeto), T)
+        Return DirectCast(objeto.GetType().GetProperty(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(objeto), T)
     End Function
 End Class
 

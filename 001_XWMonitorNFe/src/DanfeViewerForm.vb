@@ -67,7 +67,7 @@ Public Class DanfeViewerForm
             Return
         End If
 
-        Process.Start(New ProcessStartInfo(_caminhoPdf) With {.UseShellExecute = True})
+        AberturaPeloSistema.Abrir(_caminhoPdf)
     End Sub
 
     Private Sub AjustarJanelaAoConteudo()

@@ -449,7 +449,7 @@ Public Class Form1
         If Not ValidarDestinatarioParaOperacao() Then Return
         Try
             Dim documento = ObterDocumentoSelecionado()
-            Process.Start(New ProcessStartInfo(documento.CaminhoArquivo) With {.UseShellExecute = True})
+            AberturaPeloSistema.Abrir(documento.CaminhoArquivo)
         Catch ex As Exception
             AtualizarStatus(ex.Message)
             MessageBox.Show(ex.Message, "Abrir XML", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -481,7 +481,7 @@ Public Class Form1
             ValidarSuporteDanfe(documento)
             ' The PDF is written to a "PDF" subfolder next to the XML.
             Dim pdf = _danfeService.GerarPdfDanfe(documento.CaminhoArquivo, System.IO.Path.Combine(System.IO.Path.GetDirectoryName(documento.CaminhoArquivo), "PDF"))
-            Process.Start(New ProcessStartInfo(pdf) With {.UseShellExecute = True})
+            AberturaPeloSistema.Abrir(pdf)
             AtualizarStatus("PDF do DANFE gerado e aberto para impressao.")
         Catch ex As Exception
             AtualizarStatus(ex.Message)

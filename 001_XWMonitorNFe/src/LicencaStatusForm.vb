@@ -32,7 +32,7 @@ Public Class LicencaStatusForm
         ' Starting a missing folder would fail, so it is created first; CreateDirectory does
         ' nothing when the folder already exists.
         IO.Directory.CreateDirectory(folder)
-        Process.Start(New ProcessStartInfo(folder) With {.UseShellExecute = True})
+        AberturaPeloSistema.Abrir(folder)
     End Sub
 
     Private Sub BtnFechar_Click(sender As Object, e As EventArgs) Handles BtnFechar.Click

@@ -22,7 +22,7 @@ Public Class XmlLeituraHumanaForm
     Private Sub BtnAbrirOriginal_Click(sender As Object, e As EventArgs)
         ' Opens the file with the program Windows associates with its extension, not inside this
         ' form.
-        Process.Start(New ProcessStartInfo(_documento.CaminhoArquivo) With {.UseShellExecute = True})
+        AberturaPeloSistema.Abrir(_documento.CaminhoArquivo)
     End Sub
 
     Private Sub BtnFechar_Click(sender As Object, e As EventArgs)

@@ -14,6 +14,7 @@ Public MustInherit Class TesteDoPrograma
     Public Const Cnpj As String = "12345678000190"
     Public Const RazaoSocial As String = "EMPRESA DESTINATARIA TESTE LTDA"
     Protected Shared ReadOnly Raiz As String
+    Private Shared ReadOnly Abertos As String
     Protected ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), "xwmonitor-teste-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _arquivoSettings As String = Path.Combine(MonitorAppSettingsStore.ObterDiretorioConfiguracao(), "app-settings.txt")
     Private ReadOnly _settingsOriginais As String
@@ -22,6 +23,12 @@ Public MustInherit Class TesteDoPrograma
         Dim perfil = Path.Combine(Path.GetTempPath(), "xwmonitor-perfil-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("HOME", perfil)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(perfil, ".config"))
+        ' The system's opener only notes what it is handed.
+        Directory.CreateDirectory(perfil)
+        File.WriteAllText(Path.Combine(perfil, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Path.Combine(perfil, "abertos.txt") & """" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(perfil, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", perfil & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Abertos = Path.Combine(perfil, "abertos.txt")
         Raiz = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(Raiz, "XWMonitorNFe.sln"))
             Raiz = Path.GetDirectoryName(Raiz.TrimEnd("/"c))
@@ -97,6 +104,17 @@ Public MustInherit Class TesteDoPrograma
         File.Copy(Amostra(amostraNome), destino, True)
         Return destino
     End Function
+
+    ''' <summary>
+    ''' Waits for the system's opener to be handed the path.
+    ''' </summary>
+    Protected Shared Sub EsperarAbertura(caminho As String)
+        For tentativa = 1 To 100
+            If File.Exists(Abertos) AndAlso File.ReadAllLines(Abertos).Contains(caminho) Then Return
+            Threading.Thread.Sleep(50)
+        Next
+        Assert.Fail("Nao foi aberto: " & caminho)
+    End Sub
 
     Protected Shared Sub CriarCertificado(cnpjCertificado As String)
         Using processo = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(Raiz, "stubs", "criar-certificado.sh") & """ " & cnpjCertificado) With {.UseShellExecute = False})

@@ -23,4 +23,23 @@ Public Class InicioTestes
         Dim salvo = New MonitorAppSettingsStore().Load().ObterDestinatarioSelecionado()
         Assert.Equal("SP", salvo.Uf)
     End Sub
+
+    <Fact>
+    Public Sub AjudaMostraOManualEOSuporteESairEncerra()
+        SalvarSettings(Sub(s) s.MinimizarParaBandeja = True)
+        Dim form = AbrirForm1()
+        Using janelas As New Janelas()
+            form.MenuManualUsuario.PerformClick()
+            form.MenuSuporte.PerformClick()
+            Assert.Equal(2, janelas.Mensagens.Count)
+            Assert.StartsWith("Manual do Usuario: VALDANOR Monitor NF-e - Manual rapido", janelas.Mensagens(0))
+            Assert.Contains("1. Cadastro de destinatario/CNPJ: acesse Sistema > Destinatario", janelas.Mensagens(0))
+            Assert.Contains("10. Bandeja do sistema:", janelas.Mensagens(0))
+            Assert.Equal("Suporte: Suporte SeldeVel: suporte@empresa.example", janelas.Mensagens(1))
+        End Using
+
+        ' Sair closes even with the tray option on.
+        form.MenuSair.PerformClick()
+        Assert.True(form.IsDisposed)
+    End Sub
 End Class

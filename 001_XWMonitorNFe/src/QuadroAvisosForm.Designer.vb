@@ -31,7 +31,7 @@ Partial Class QuadroAvisosForm
         Me.TxtResumo.ReadOnly = True
         Me.TxtResumo.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.TxtResumo.Size = New System.Drawing.Size(760, 250)
-        Me.TxtResumo.TabIndex = 0
+        Me.TxtResumo.TabIndex = 1
         '
         'LblLog
         '
@@ -49,7 +49,7 @@ Partial Class QuadroAvisosForm
         Me.TxtLog.ReadOnly = True
         Me.TxtLog.ScrollBars = System.Windows.Forms.ScrollBars.Both
         Me.TxtLog.Size = New System.Drawing.Size(760, 200)
-        Me.TxtLog.TabIndex = 1
+        Me.TxtLog.TabIndex = 2
         Me.TxtLog.WordWrap = False
         '
         'BtnFechar
@@ -57,7 +57,7 @@ Partial Class QuadroAvisosForm
         Me.BtnFechar.Location = New System.Drawing.Point(677, 500)
         Me.BtnFechar.Name = "BtnFechar"
         Me.BtnFechar.Size = New System.Drawing.Size(95, 28)
-        Me.BtnFechar.TabIndex = 2
+        Me.BtnFechar.TabIndex = 0
         Me.BtnFechar.Text = "Fechar"
         Me.BtnFechar.UseVisualStyleBackColor = True
         '

@@ -16,11 +16,6 @@ namespace NFe.Classes
             DateTimeOffset valor;
             return DateTimeOffset.TryParse(texto, CultureInfo.InvariantCulture, DateTimeStyles.None, out valor) ? valor : (DateTimeOffset?)null;
         }
-
-        public static string Texto(DateTimeOffset? valor)
-        {
-            return valor.HasValue ? valor.Value.ToString("yyyy-MM-dd'T'HH:mm:sszzz", CultureInfo.InvariantCulture) : null;
-        }
     }
 
     [XmlRoot("nfeProc", Namespace = Layout.Ns), XmlType(Namespace = Layout.Ns)]
@@ -54,7 +49,6 @@ namespace NFe.Classes
     public class ide
     {
         public string natOp { get; set; }
-        public string mod { get; set; }
         public string serie { get; set; }
         public string nNF { get; set; }
         [XmlElement("dhEmi")] public string dhEmiTexto { get; set; }
@@ -62,8 +56,8 @@ namespace NFe.Classes
         public string tpNF { get; set; }
         public string tpAmb { get; set; }
 
-        [XmlIgnore] public DateTimeOffset dhEmi { get { return Layout.Data(dhEmiTexto) ?? DateTimeOffset.MinValue; } set { dhEmiTexto = Layout.Texto(value); } }
-        [XmlIgnore] public DateTimeOffset? dhSaiEnt { get { return Layout.Data(dhSaiEntTexto); } set { dhSaiEntTexto = Layout.Texto(value); } }
+        [XmlIgnore] public DateTimeOffset dhEmi => Layout.Data(dhEmiTexto) ?? DateTimeOffset.MinValue;
+        [XmlIgnore] public DateTimeOffset? dhSaiEnt => Layout.Data(dhSaiEntTexto);
     }
 
     [XmlType(Namespace = Layout.Ns)]
@@ -103,7 +97,6 @@ namespace NFe.Classes
     [XmlType(Namespace = Layout.Ns)]
     public class det
     {
-        [XmlAttribute] public int nItem { get; set; }
         public prod prod { get; set; }
         public imposto imposto { get; set; }
     }
@@ -294,13 +287,10 @@ namespace NFe.Classes
     [XmlType(Namespace = Layout.Ns)]
     public class infProt
     {
-        public string tpAmb { get; set; }
-        public string chNFe { get; set; }
         [XmlElement("dhRecbto")] public string dhRecbtoTexto { get; set; }
         public string nProt { get; set; }
         public int cStat { get; set; }
-        public string xMotivo { get; set; }
 
-        [XmlIgnore] public DateTimeOffset dhRecbto { get { return Layout.Data(dhRecbtoTexto) ?? DateTimeOffset.MinValue; } set { dhRecbtoTexto = Layout.Texto(value); } }
+        [XmlIgnore] public DateTimeOffset dhRecbto => Layout.Data(dhRecbtoTexto) ?? DateTimeOffset.MinValue;
     }
 }

@@ -926,7 +926,7 @@ Public Class Form1
     ''' <summary>
     ''' MinValue marks a state that was never queried.
     ''' </summary>
-    Private Function FormatarDataMonitor(valor As DateTimeOffset) As String
+    Friend Shared Function FormatarDataMonitor(valor As DateTimeOffset) As String
         If valor = DateTimeOffset.MinValue Then
             Return "Sem consulta"
         End If

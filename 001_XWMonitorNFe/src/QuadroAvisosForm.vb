@@ -21,8 +21,8 @@ Public Class QuadroAvisosForm
 
         linhas.AppendLine(String.Format("Destinatario: {0} - {1} ({2}) | Certificado: {3}", destinatario.Cnpj, destinatario.RazaoSocial, destinatario.Uf, destinatario.CertificadoConfigurado))
         linhas.AppendLine()
-        linhas.AppendLine("Ultima consulta: " & FormatarData(estado.UltimaConsultaEm))
-        linhas.AppendLine("Proxima consulta permitida: " & FormatarData(estado.ProximaConsultaPermitidaEm))
+        linhas.AppendLine("Ultima consulta: " & Form1.FormatarDataMonitor(estado.UltimaConsultaEm))
+        linhas.AppendLine("Proxima consulta permitida: " & Form1.FormatarDataMonitor(estado.ProximaConsultaPermitidaEm))
         linhas.AppendLine(String.Format("ultNSU: {0} | maxNSU: {1} | NSUs pendentes (estimativa): {2}", estado.UltimoNsu, estado.MaxNsu, DistribuicaoDFeMonitor.CalcularQuantidadePendenteEstimada(estado.UltimoNsu, estado.MaxNsu)))
         linhas.AppendLine()
         linhas.AppendLine(String.Format("Documentos baixados: {0} | Valor total: {1}", documentos.Count, documentos.Sum(Function(doc) doc.ValorTotal).ToString("C2", New CultureInfo("pt-BR"))))
@@ -36,10 +36,6 @@ Public Class QuadroAvisosForm
         linhas.AppendLine(String.Format("Monitor automatico: {0} | Intervalo: {1} min", If(settings.MonitoramentoAutomatico, "ativo", "inativo"), settings.IntervaloMonitoramentoAutomaticoMinutos))
 
         Return linhas.ToString()
-    End Function
-
-    Private Shared Function FormatarData(valor As DateTimeOffset) As String
-        Return If(valor = DateTimeOffset.MinValue, "Sem consulta", valor.LocalDateTime.ToString("dd/MM/yyyy HH:mm:ss"))
     End Function
 
     Private Shared Function LerUltimasLinhasLog(caminhoLog As String) As String

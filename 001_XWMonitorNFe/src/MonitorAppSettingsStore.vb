@@ -1,5 +1,6 @@
 Imports System.Globalization
 Imports System.IO
+Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>
@@ -53,7 +54,7 @@ Public Class MonitorAppSettingsStore
                     Case "ProxyUsuario"
                         settings.ProxyUsuario = valor
                     Case "ProxySenha"
-                        settings.ProxySenha = valor
+                        settings.ProxySenha = DesprotegerSenha(valor)
                     Case "IntervaloComNovidadeMinutos"
                         ' A value that does not parse leaves the default already held by settings.
                         ' There is no range check, so zero or negative values pass through.
@@ -103,7 +104,7 @@ Public Class MonitorAppSettingsStore
             "ProxyServidor=" & settings.ProxyServidor,
             "ProxyPorta=" & settings.ProxyPorta,
             "ProxyUsuario=" & settings.ProxyUsuario,
-            "ProxySenha=" & settings.ProxySenha,
+            "ProxySenha=" & ProtegerSenha(settings.ProxySenha),
             "IntervaloComNovidadeMinutos=" & settings.IntervaloComNovidadeMinutos.ToString(CultureInfo.InvariantCulture),
             "IntervaloSemNovidadeMinutos=" & settings.IntervaloSemNovidadeMinutos.ToString(CultureInfo.InvariantCulture),
             "IntervaloErroMinutos=" & settings.IntervaloErroMinutos.ToString(CultureInfo.InvariantCulture),
@@ -179,6 +180,33 @@ Public Class MonitorAppSettingsStore
         End If
 
         Return padrao
+    End Function
+
+    ''' <summary>
+    ''' The proxy password is kept encrypted for the current Windows user (DPAPI), in Base64.
+    ''' </summary>
+    Private Shared Function ProtegerSenha(senha As String) As String
+        If String.IsNullOrEmpty(senha) Then
+            Return String.Empty
+        End If
+
+        Return Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(senha), Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>
+    ''' A value that is not a protected password, as written in plain text by earlier versions, is
+    ''' read as it is.
+    ''' </summary>
+    Private Shared Function DesprotegerSenha(valor As String) As String
+        If String.IsNullOrEmpty(valor) Then
+            Return String.Empty
+        End If
+
+        Try
+            Return Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(valor), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
+            Return valor
+        End Try
     End Function
 
     Private Function DesserializarDestinatario(valor As String) As MonitorDestinatarioConfig

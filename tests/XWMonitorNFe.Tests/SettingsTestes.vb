@@ -14,6 +14,8 @@ Public Class SettingsTestes
                        End Sub)
 
         Assert.Contains("Destinatario=98765432000110|A B COMERCIO|RJ|AB12", File.ReadAllLines(_arquivo))
+        ' The proxy password is not written in plain text.
+        Assert.DoesNotContain("se=nha", File.ReadAllText(_arquivo))
         Dim lido = New MonitorAppSettingsStore().Load()
         Assert.Equal(Cnpj, lido.CnpjSelecionado)
         Assert.Equal({"98765432000110", Cnpj}, lido.Destinatarios.Select(Function(d) d.Cnpj).ToArray())
@@ -26,12 +28,14 @@ Public Class SettingsTestes
 
     <Fact>
     Public Sub ValorQueNaoConverteMantemOPadrao()
-        File.WriteAllLines(_arquivo, {"IntervaloErroMinutos=abc", "RegistrosPorPagina=50", "MinimizarParaBandeja=talvez", "Destinatario=123|so dois"})
+        File.WriteAllLines(_arquivo, {"IntervaloErroMinutos=abc", "RegistrosPorPagina=50", "MinimizarParaBandeja=talvez", "Destinatario=123|so dois", "ProxySenha=senha antiga"})
         Dim lido = New MonitorAppSettingsStore().Load()
         Assert.Equal(15, lido.IntervaloErroMinutos)
         Assert.Equal(50, lido.RegistrosPorPagina)
         Assert.True(lido.MinimizarParaBandeja)
         Assert.Empty(lido.Destinatarios)
+        ' A password saved in plain text before is still read.
+        Assert.Equal("senha antiga", lido.ProxySenha)
     End Sub
 
     <Fact>

@@ -236,8 +236,10 @@ Public Class DistribuicaoDFeMonitor
         Dim xml = DescompactarDocZip(base64)
         Dim chave = ExtrairChave(xml)
         ' Named by access key, else by NSU; NSU "12345" with no schema gives
-        ' "000000000012345_docZip.xml". The same name overwrites the earlier file.
+        ' "000000000012345_docZip.xml". An event also takes its NSU, since one invoice can have
+        ' several events of the same schema. The same name overwrites the earlier file.
         Dim nomeBase = If(Not String.IsNullOrWhiteSpace(chave), chave, nsu)
+        If nomeBase = chave AndAlso schema.IndexOf("evento", StringComparison.OrdinalIgnoreCase) >= 0 Then nomeBase &= "_" & nsu
         Dim fileName = $"{nomeBase}_{schema}.xml"
         Dim tipoDocumento = DeterminarTipoDocumento(schema, xml)
         Dim tipoPath = ObterDiretorioTipo(tipoDocumento)

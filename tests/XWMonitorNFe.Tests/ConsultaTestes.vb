@@ -62,10 +62,13 @@ Public Class ConsultaTestes
             Assert.Equal(138, primeira.CodigoStatus)
             Assert.Equal({"000000000000001", "000000000000002", "000000000000003", "000000000000004"}, primeira.Documentos.Select(Function(d) d.Nsu).ToArray())
 
-            ' A file dropped in while the service runs comes with the next NSU.
+            ' Files dropped in while the service runs come with the next NSUs.
             servico.Publicar(Cnpj, Amostra("3-resumo-nfe.xml"), "5-resumo-novo.xml")
+            servico.Publicar(Cnpj, Amostra("4-evento-cancelamento.xml"), "6-evento-novo.xml")
             Dim segunda = New DistribuicaoDFeMonitor(Config()).ConsultarNovosDocumentos()
-            Assert.Equal("000000000000005", Assert.Single(segunda.Documentos).Nsu)
+            Assert.Equal({"000000000000005", "000000000000006"}, segunda.Documentos.Select(Function(d) d.Nsu).ToArray())
+            ' A second event of the same invoice and schema keeps the first.
+            Assert.Equal(2, Directory.GetFiles(Path.Combine(PastaDownloads, "NFe"), "*_procEventoNFe_v1.00.xsd.xml").Length)
 
             Dim terceira = New DistribuicaoDFeMonitor(Config()).ConsultarNovosDocumentos()
             Assert.Equal(137, terceira.CodigoStatus)

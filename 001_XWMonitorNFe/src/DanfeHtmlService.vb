@@ -219,7 +219,7 @@ Public Class DanfeHtmlService
             .DataInclusao = File.GetLastWriteTime(caminhoXml),
             .DataInclusaoTexto = File.GetLastWriteTime(caminhoXml).ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture),
             .TipoDocumento = ObterTipoDocumento(Valor(ide, "mod")),
-            .CaminhoPdf = Path.Combine(Path.GetDirectoryName(caminhoXml), "PDF", Path.GetFileNameWithoutExtension(caminhoXml) & ".pdf")
+            .CaminhoPdf = ObterCaminhoPdfCatalogo(caminhoXml, ObterTipoDocumento(Valor(ide, "mod")))
         }
     End Function
 

@@ -479,8 +479,8 @@ Public Class Form1
         Try
             Dim documento = ObterDocumentoSelecionado()
             ValidarSuporteDanfe(documento)
-            ' The PDF is written to a "PDF" subfolder next to the XML.
-            Dim pdf = _danfeService.GerarPdfDanfe(documento.CaminhoArquivo, System.IO.Path.Combine(System.IO.Path.GetDirectoryName(documento.CaminhoArquivo), "PDF"))
+            ' The PDF is written to the PDF folder of the document's type, where the list keeps it.
+            Dim pdf = _danfeService.GerarPdfDanfe(documento.CaminhoArquivo, System.IO.Path.GetDirectoryName(documento.CaminhoPdf))
             AberturaPeloSistema.Abrir(pdf)
             AtualizarStatus("PDF do DANFE gerado e aberto para impressao.")
         Catch ex As Exception

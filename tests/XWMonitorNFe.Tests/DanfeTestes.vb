@@ -138,11 +138,11 @@ Public Class DanfeTestes
     End Sub
 
     <Fact>
-    Public Sub ImprimirDanfeGeraOPdfAoLadoDoXmlEOEntregaAoSistema()
+    Public Sub ImprimirDanfeGeraOPdfNaPastaDoTipoEOEntregaAoSistema()
         SalvarSettings()
         CopiarParaDownloads("nfce-modelo65.xml", "procNFe_v4.00.xsd")
         Dim form = AbrirForm1()
-        Dim pdf = Path.Combine(PastaDownloads, "NFCe", "Notas", "PDF", "nfce-modelo65_procNFe_v4.00.xsd.pdf")
+        Dim pdf = Path.Combine(PastaDownloads, "NFCe", "PDF", "nfce-modelo65_procNFe_v4.00.xsd.pdf")
         form.BtnImprimirDanfe.PerformClick()
 
         Assert.Equal("PDF do DANFE gerado e aberto para impressao.", form.TxtResultado.Text)

@@ -308,14 +308,13 @@ Public Class Form1
 
         Dim numeroInicial = TxtNumeroInicial.Text.Trim()
         If Not String.IsNullOrWhiteSpace(numeroInicial) Then
-            ' Bounds compare as text, character by character from the left, ignoring case. For
-            ' example "0123" >= "0100" holds.
-            filtrados = filtrados.Where(Function(doc) String.Compare(doc.Numero, numeroInicial, StringComparison.OrdinalIgnoreCase) >= 0)
+            ' Bounds compare as numbers, so "88" is below "100" and "0123" >= "100" holds.
+            filtrados = filtrados.Where(Function(doc) Val(doc.Numero) >= Val(numeroInicial))
         End If
 
         Dim numeroFinal = TxtNumeroFinal.Text.Trim()
         If Not String.IsNullOrWhiteSpace(numeroFinal) Then
-            filtrados = filtrados.Where(Function(doc) String.Compare(doc.Numero, numeroFinal, StringComparison.OrdinalIgnoreCase) <= 0)
+            filtrados = filtrados.Where(Function(doc) Val(doc.Numero) <= Val(numeroFinal))
         End If
 
         If CmbSituacaoNFe.SelectedIndex > 0 Then

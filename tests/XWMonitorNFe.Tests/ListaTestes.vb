@@ -31,6 +31,11 @@ Public Class ListaTestes
                                                            form.TxtNumeroInicial.Text = "1234"
                                                            form.TxtNumeroFinal.Text = "1235"
                                                        End Sub))
+        ' Numbers of different lengths compare as numbers.
+        Assert.Equal({"88"}, Pesquisar(form, Sub()
+                                                 form.TxtNumeroInicial.Text = "50"
+                                                 form.TxtNumeroFinal.Text = "100"
+                                             End Sub))
         Assert.Equal({"1235"}, Pesquisar(form, Sub() form.CmbSituacaoNFe.SelectedItem = "Cancelado"))
         Assert.Equal({"1234", "88"}, Pesquisar(form, Sub() form.CmbSituacaoNFe.SelectedItem = "Autorizado"))
         Assert.Equal({"1235", "88"}, Pesquisar(form, Sub()

@@ -48,7 +48,7 @@ Public Class DanfeHtmlService
 
     ''' <summary>
     ''' Because the list is sorted newest first, the first item is the most recently written
-    ''' procNFe.
+    ''' procNFe. The HTML takes the XML file name with an .html extension, in diretorioSaida.
     ''' </summary>
     Public Function GerarDanfeDoUltimoXml(ByVal diretorioDownload As String, ByVal diretorioSaida As String) As String
         Dim arquivos = ListarXmlsProcessados(diretorioDownload)
@@ -58,7 +58,7 @@ Public Class DanfeHtmlService
             Throw New FileNotFoundException("Nenhum XML procNFe foi encontrado para gerar o DANFE.")
         End If
 
-        Return GerarDanfeHtmlTemporario(ultimo.CaminhoArquivo)
+        Return GerarDanfeHtml(ultimo.CaminhoArquivo, diretorioSaida, Path.GetFileNameWithoutExtension(ultimo.CaminhoArquivo) & ".html")
     End Function
 
     ''' <summary>
@@ -140,10 +140,10 @@ Public Class DanfeHtmlService
                 Directory.CreateDirectory(diretorioXmlAlvo)
                 Directory.CreateDirectory(diretorioPdfAlvo)
 
-                ' PDFs are taken from the PDF folder beside the XML's current location before the
+                ' The XML's PDF is taken from the PDF folder beside its current location before the
                 ' XML moves. After the move that folder can no longer be found from the XML.
                 Dim diretorioPdfOrigem = Path.Combine(Path.GetDirectoryName(caminhoAtual), "PDF")
-                MoverPdfsLegados(diretorioPdfOrigem, diretorioPdfAlvo)
+                MoverPdfsLegados(diretorioPdfOrigem, diretorioPdfAlvo, Path.GetFileNameWithoutExtension(caminhoAtual) & ".pdf")
 
                 ' The case-insensitive comparison keeps an XML that is already in place from being
                 ' moved onto itself or deleted.
@@ -825,10 +825,10 @@ Public Class DanfeHtmlService
     End Function
 
     ''' <summary>
-    ''' Moves PDFs from the old folder to the new one. On a name clash the destination copy is kept
-    ''' and the source copy is deleted. Per-file errors are ignored.
+    ''' Moves the PDFs that match padrao from the old folder to the new one. On a name clash the
+    ''' destination copy is kept and the source copy is deleted. Per-file errors are ignored.
     ''' </summary>
-    Private Sub MoverPdfsLegados(ByVal diretorioOrigem As String, ByVal diretorioDestino As String)
+    Private Sub MoverPdfsLegados(ByVal diretorioOrigem As String, ByVal diretorioDestino As String, ByVal padrao As String)
         If String.IsNullOrWhiteSpace(diretorioOrigem) OrElse String.IsNullOrWhiteSpace(diretorioDestino) Then
             Return
         End If
@@ -841,7 +841,7 @@ Public Class DanfeHtmlService
 
         Directory.CreateDirectory(diretorioDestino)
 
-        For Each pdfOrigem In Directory.GetFiles(diretorioOrigem, "*.pdf", SearchOption.TopDirectoryOnly)
+        For Each pdfOrigem In Directory.GetFiles(diretorioOrigem, padrao, SearchOption.TopDirectoryOnly)
             Try
                 Dim pdfDestino = Path.Combine(diretorioDestino, Path.GetFileName(pdfOrigem))
                 If File.Exists(pdfDestino) Then
@@ -886,8 +886,8 @@ Public Class DanfeHtmlService
         }
 
         Using processo = Process.Start(inicio)
-            ' Waits at most 30 seconds for the browser to exit.
-            processo.WaitForExit(30000)
+            ' Waits at most 30 seconds for the browser to exit, then stops it.
+            If Not processo.WaitForExit(30000) Then processo.Kill()
         End Using
 
         If Not File.Exists(caminhoPdf) Then

@@ -76,7 +76,7 @@ Public Class DanfeViewerForm
         End If
 
         Dim areaTrabalho = Screen.FromControl(Me).WorkingArea
-        Dim largura = Math.Max(960, Math.Min(areaTrabalho.Width - 40, 880))
+        Dim largura = Math.Max(880, Math.Min(areaTrabalho.Width - 40, 960))
         ' Content height plus toolbar plus 60, capped at the screen's working height minus 40, and
         ' at least 680. E.g. 1000 + 46 + 60 = 1106 becomes 1040 on a 1080-high working area.
         Dim altura = Math.Max(680, Math.Min(areaTrabalho.Height - 40, browserDanfe.Document.Body.ScrollRectangle.Height + pnlTopo.Height + 60))

@@ -667,10 +667,11 @@ Public Class Form1
     End Function
 
     Private Sub ConfigurarBandeja()
-        ' Called again after Parametros. Disposing the previous icon keeps a second tray icon from
-        ' appearing. Reassigning the WithEvents field moves the DoubleClick handler to the new
-        ' icon.
+        ' Called again after Parametros. Disposing the previous icon and its menu keeps a second
+        ' tray icon from appearing. Reassigning the WithEvents field moves the DoubleClick handler
+        ' to the new icon.
         If _notifyIcon IsNot Nothing Then
+            _notifyIcon.ContextMenuStrip.Dispose()
             _notifyIcon.Dispose()
         End If
 
@@ -881,10 +882,11 @@ Public Class Form1
             _licencaStatus.DaysRemaining,
             _licencaStatus.Message)
 
-        ' Each call prepends a new license line to whatever the box already holds.
+        ' A call prepends the license line to whatever the box already holds, unless that same
+        ' line already heads it.
         If String.IsNullOrWhiteSpace(TxtResultado.Text) Then
             AtualizarStatus(licencaTexto)
-        Else
+        ElseIf Not TxtResultado.Text.StartsWith(licencaTexto, StringComparison.Ordinal) Then
             AtualizarStatus(licencaTexto & Environment.NewLine & TxtResultado.Text)
         End If
 

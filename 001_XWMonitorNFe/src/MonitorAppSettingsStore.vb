@@ -235,10 +235,10 @@ Public Class MonitorAppSettingsStore
     End Function
 
     Private Function Escapar(valor As String) As String
-        ' Replaces '|' and CRLF with spaces so a value cannot add fields or split the line, for
-        ' example "A|B" becomes "A B". This is lossy: Desescapar only trims and cannot restore the
-        ' original.
-        Return (If(valor, String.Empty)).Replace("|", " ").Replace(Environment.NewLine, " ")
+        ' Replaces '|' and line breaks (CRLF, CR or LF) with spaces so a value cannot add fields or
+        ' split the line, for example "A|B" becomes "A B". This is lossy: Desescapar only trims and
+        ' cannot restore the original.
+        Return (If(valor, String.Empty)).Replace("|", " ").Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ")
     End Function
 
     Private Function Desescapar(valor As String) As String

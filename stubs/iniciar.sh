@@ -7,7 +7,7 @@ set -e
 raiz=$(cd "$(dirname "$0")/.." && pwd)
 porta=${DISTDFE_PORTA:-8085}
 dotnet build "$raiz/XWMonitorNFe.sln" -v q -nologo
-saida=$raiz/001_XWMonitorNFe/src/bin/Debug/net48
+saida=$raiz/src/XWMonitorNFe/bin/Debug/net48
 
 "$raiz/stubs/criar-certificado.sh" 12345678000190 "EMPRESA DESTINATARIA TESTE LTDA"
 # Windows always has this key; Mono's registry has it only once it is made.

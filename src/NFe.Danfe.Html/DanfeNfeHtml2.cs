@@ -312,7 +312,7 @@ namespace NFe.Danfe.Html
 
         private int ObterQuantidadeLinhasPrimeiraPagina(IList<Produto> produtos)
         {
-            var minimoCarcteresPorLinha = 800;
+            var maximoCaracteresPrimeiraPagina = 800;
             var mediumQtdLinhasPrimeiraPagina = 7;
             var qtdLinhasPrimeiraPagina = 12;
 
@@ -322,7 +322,7 @@ namespace NFe.Danfe.Html
                 return _qtdLinhasPrimeiraPagina;
 
             var qtdCaracteresPrimeiraPagina = ObterQuantidadeCaracteresCampoDescricaoProduto(produtos, 0, qtdLinhasPrimeiraPagina);
-            if (qtdCaracteresPrimeiraPagina <= minimoCarcteresPorLinha)
+            if (qtdCaracteresPrimeiraPagina <= maximoCaracteresPrimeiraPagina)
             {
                 _qtdLinhasPrimeiraPagina = qtdLinhasPrimeiraPagina;
                 return qtdLinhasPrimeiraPagina;
@@ -341,8 +341,8 @@ namespace NFe.Danfe.Html
         /// <returns></returns>
         private int ObterQuantidadeLinhasPaginasSubsequentes(IList<Produto> produtos)
         {
-            var mediumQtdLinhasPrimeiraPagina = 24;
-            var qtdLinhasPrimeiraPagina = 50;
+            var mediumQtdLinhasPaginaSubsequente = 24;
+            var qtdLinhasPaginaSubsequente = 50;
 
             // Cached the same way as the first-page count. It calls the first-page count first, so
             // it measures the items that come after the first page.
@@ -351,16 +351,16 @@ namespace NFe.Danfe.Html
 
             var qtdLinhasPagina = ObterQuantidadeLinhasPrimeiraPagina(produtos);
 
-            var qtdMaximoCaracteres = ObterQuantidadeCaracteresCampoDescricaoProduto(produtos, qtdLinhasPagina, qtdLinhasPrimeiraPagina);
+            var qtdMaximoCaracteres = ObterQuantidadeCaracteresCampoDescricaoProduto(produtos, qtdLinhasPagina, qtdLinhasPaginaSubsequente);
             if (qtdMaximoCaracteres <= 3000)
             {
-                _qtdLinhasPaginaSubsequente = qtdLinhasPrimeiraPagina;
-                return qtdLinhasPrimeiraPagina;
+                _qtdLinhasPaginaSubsequente = qtdLinhasPaginaSubsequente;
+                return qtdLinhasPaginaSubsequente;
             }
             else
             {
-                _qtdLinhasPaginaSubsequente = mediumQtdLinhasPrimeiraPagina;
-                return mediumQtdLinhasPrimeiraPagina;
+                _qtdLinhasPaginaSubsequente = mediumQtdLinhasPaginaSubsequente;
+                return mediumQtdLinhasPaginaSubsequente;
             }
         }
 
@@ -368,8 +368,7 @@ namespace NFe.Danfe.Html
         {
             // Sums the description lengths of the items in the window. A product with a null
             // Descricao throws here. A window past the end of the list sums to 0.
-            var qtdCaracteres = produtos.Skip(skip).Take(take).Sum(n => n.Descricao.Length);
-            return qtdCaracteres;
+            return produtos.Skip(skip).Take(take).Sum(n => n.Descricao.Length);
         }
 
         /// <summary>
@@ -380,12 +379,11 @@ namespace NFe.Danfe.Html
         {
             var totalItens = produtos.Count();
             var qtdPrimeiraPagina = ObterQuantidadeLinhasPrimeiraPagina(produtos);
-            var qtPagineasSubsequentes = ObterQuantidadeLinhasPaginasSubsequentes(produtos);
+            var qtdLinhasPaginaSubsequente = ObterQuantidadeLinhasPaginasSubsequentes(produtos);
             // Example: 30 items with 12 on page one and 50 per later page gives ceil(18 / 50.0) +
             // 1 = 2. With 12 items or fewer the numerator is zero or negative, the ceiling is 0,
             // and the result is 1, which ends MontarDanfe after the first page.
-            var result = (int)Math.Ceiling((totalItens - qtdPrimeiraPagina) / (double)qtPagineasSubsequentes) + 1;
-            return result;
+            return (int)Math.Ceiling((totalItens - qtdPrimeiraPagina) / (double)qtdLinhasPaginaSubsequente) + 1;
         }
 
         /// <summary>
@@ -418,14 +416,14 @@ namespace NFe.Danfe.Html
             // than 3000 characters. Every later page uses this same count.
             var qtItensPaginaSubsequente = ObterQuantidadeLinhasPaginasSubsequentes(danfeNfe.Produtos.ToList());
 
-            var skapSubsequente = qtLinhas;
+            var skipSubsequente = qtLinhas;
             // Runs once per page after the first. The skip offset grows by the same count each
             // time, so page n starts at item qtLinhas + (n - 2) * qtItensPaginaSubsequente.
             for (var p = 0; p < qPages - 1; p++)
             {
                 paginaAtual++;
 
-                var produtos = danfeNfe.Produtos.Skip(skapSubsequente).Take(qtItensPaginaSubsequente).ToList();
+                var produtos = danfeNfe.Produtos.Skip(skipSubsequente).Take(qtItensPaginaSubsequente).ToList();
                 var paginaSubsequente = MontarPaginaSubsequente(produtos, paginaAtual.ToString(), qPages.ToString());
                 paginaSubsequente = MontarMarcaDagua(danfeNfe, paginaSubsequente);
 
@@ -451,7 +449,7 @@ namespace NFe.Danfe.Html
 
                 // Must advance after the page is built. Moving it earlier would skip a block of
                 // items.
-                skapSubsequente += qtItensPaginaSubsequente;
+                skipSubsequente += qtItensPaginaSubsequente;
             }
 
             //html à ser exibido
@@ -461,8 +459,7 @@ namespace NFe.Danfe.Html
         private string FinalizarProcesso(string htmlPage)
         {
             // Clears the [next-page] tag left on the last page so it does not show in the output.
-            var fimHtml = RemoveTag("[next-page]", htmlPage);
-            return fimHtml;
+            return RemoveTag("[next-page]", htmlPage);
         }
 
         private string RemoveTag(string tag, string htmlPage)
@@ -470,8 +467,7 @@ namespace NFe.Danfe.Html
             var dictionaryReplace = new Dictionary<string, string>();
             dictionaryReplace.Add(tag, "");
 
-            var html = LerTemplateEsubstituirTags(htmlPage, dictionaryReplace);
-            return html;
+            return LerTemplateEsubstituirTags(htmlPage, dictionaryReplace);
         }
 
         private string AdicionarProximaPagina(string paginaAnterior, string paginaProxima)
@@ -481,8 +477,7 @@ namespace NFe.Danfe.Html
             // expected to carry exactly one.
             dictionaryReplace.Add("[next-page]", paginaProxima);
 
-            var html = LerTemplateEsubstituirTags(paginaAnterior, dictionaryReplace);
-            return html;
+            return LerTemplateEsubstituirTags(paginaAnterior, dictionaryReplace);
         }
 
         private string MontarMarcaDagua(Dominio.DanfeNFe danfeNFe, string nfeHtml)
@@ -552,8 +547,7 @@ namespace NFe.Danfe.Html
                 var linhaProduto = MontarLinhaTabelaProduto(produto);
                 sbProdutos.Append(linhaProduto);
             }
-            var produtoHtml = MontarProduto(sbProdutos.ToString(), htmlCreditos);
-            return produtoHtml;
+            return MontarProduto(sbProdutos.ToString(), htmlCreditos);
         }
 
         private string MontarPaginaSubsequente(List<Produto> produtos, string paginaAtual, string qtdPaginasTotal)
@@ -573,8 +567,7 @@ namespace NFe.Danfe.Html
                 var linhaProduto = MontarLinhaTabelaProduto(produto);
                 sbProdutos.Append(linhaProduto);
             }
-            var produtoHtml = MontarProduto(sbProdutos.ToString(), htmlCreditos);
-            return produtoHtml;
+            return MontarProduto(sbProdutos.ToString(), htmlCreditos);
         }
 
 
@@ -625,7 +618,6 @@ namespace NFe.Danfe.Html
             <td>[aliqicms]</td>
             <td>[aliqipi]</td>
             </tr>";
-            var sb = new StringBuilder();
             dictionaryReplace["[code]"] = Codificar(produto.Codigo);
             // The description is cut to 120 characters for display. Page sizing still counts the
             // full length.
@@ -644,10 +636,7 @@ namespace NFe.Danfe.Html
             dictionaryReplace["[aliqicms]"] = Utils.FormatarNumero(produto.PIcms);
             dictionaryReplace["[aliqipi]"] = produto.PIpi != null ? Utils.FormatarNumero((decimal)produto.PIpi) : null;
 
-            String htmlLinha = Substituir(htmlTemplateLinha, dictionaryReplace);
-            sb.Append(htmlLinha);
-
-            return sb.ToString();
+            return Substituir(htmlTemplateLinha, dictionaryReplace);
         }
 
         /// <summary>

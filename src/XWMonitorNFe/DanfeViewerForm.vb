@@ -46,9 +46,7 @@ Public Class DanfeViewerForm
         If _abrirPdfAoCarregar Then
             ' Deferred until this handler has returned, so the viewer is launched only after the
             ' load and resize work is done.
-            BeginInvoke(CType(Sub()
-                                  AbrirPdf()
-                              End Sub, Action))
+            BeginInvoke(New Action(AddressOf AbrirPdf))
         End If
     End Sub
 

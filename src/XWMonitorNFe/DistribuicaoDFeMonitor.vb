@@ -112,7 +112,7 @@ Public Class DistribuicaoDFeMonitor
         End Using
 
         Try
-            Using response = CType(request.GetResponse(), HttpWebResponse)
+            Using response = request.GetResponse()
                 Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
                     Return reader.ReadToEnd()
                 End Using
@@ -124,7 +124,7 @@ Public Class DistribuicaoDFeMonitor
                 Throw
             End If
 
-            Using response = CType(ex.Response, HttpWebResponse)
+            Using response = ex.Response
                 Using reader As New StreamReader(response.GetResponseStream(), Encoding.UTF8)
                     Dim conteudo = reader.ReadToEnd()
                     ' The server body is put into the message so SOAP faults reach the caller.
@@ -397,7 +397,7 @@ Public Class DistribuicaoDFeMonitor
         If Long.TryParse(ultNsu, nsuAtual) AndAlso Long.TryParse(maxNsu, nsuMaximo) AndAlso nsuMaximo > nsuAtual Then
             ' Example: ultNSU 100 and maxNSU 250 give 150. Capped at Integer.MaxValue; 0 when
             ' either is unparsable or maxNSU is not greater.
-            Return CInt(Math.Min(CLng(Integer.MaxValue), nsuMaximo - nsuAtual))
+            Return CInt(Math.Min(Integer.MaxValue, nsuMaximo - nsuAtual))
         End If
 
         Return 0

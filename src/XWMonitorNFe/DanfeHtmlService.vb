@@ -814,7 +814,7 @@ Public Class DanfeHtmlService
             If parentePdf IsNot Nothing Then
                 diretorioDocumento = parentePdf.FullName
             End If
-        ElseIf Not String.Equals(Path.GetFileName(diretorioXml), tipoDocumento, StringComparison.OrdinalIgnoreCase) Then
+        ElseIf Not String.Equals(pastaAtual, tipoDocumento, StringComparison.OrdinalIgnoreCase) Then
             Dim parenteAnterior = Directory.GetParent(diretorioXml)
             If parenteAnterior IsNot Nothing AndAlso String.Equals(parenteAnterior.Name, tipoDocumento, StringComparison.OrdinalIgnoreCase) Then
                 diretorioDocumento = parenteAnterior.FullName
@@ -911,9 +911,8 @@ Public Class DanfeHtmlService
     End Function
 
     ''' <summary>
-    ''' Wraps the rendered fragment in a full page. On screen the pages sit on the cream background,
-    ''' which must match CorFundoTela. In print each page starts on a new A4 sheet and the footer is
-    ''' hidden.
+    ''' Wraps the rendered fragment in a full page. On screen the pages sit on the cream background
+    ''' CorFundoTela. In print each page starts on a new A4 sheet and the footer is hidden.
     ''' </summary>
     Private Function AjustarHtmlDanfe(ByVal htmlOriginal As String) As String
         Dim estilo = String.Join(Environment.NewLine, {
@@ -921,7 +920,7 @@ Public Class DanfeHtmlService
             "html, body {",
             "  margin: 0;",
             "  padding: 0;",
-            "  background: #f4f0da;",
+            "  background: " & CorFundoTela & ";",
             "  overflow-x: hidden;",
             "}",
             "",
@@ -929,7 +928,7 @@ Public Class DanfeHtmlService
             "  width: 100%;",
             "  box-sizing: border-box;",
             "  padding: 18px 24px 28px;",
-            "  background: #f4f0da;",
+            "  background: " & CorFundoTela & ";",
             "}",
             "",
             ".viewer-page {",

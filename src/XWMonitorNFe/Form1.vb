@@ -40,8 +40,8 @@ Public Class Form1
     Private NotInheritable Class MenuPrincipalRenderer
         Inherits ToolStripProfessionalRenderer
 
-        Private Shared ReadOnly MenuBackColor As Color = Color.FromArgb(228, 231, 236)
-        Private Shared ReadOnly ItemBackColor As Color = Color.FromArgb(238, 241, 246)
+        Friend Shared ReadOnly MenuBackColor As Color = Color.FromArgb(228, 231, 236)
+        Friend Shared ReadOnly ItemBackColor As Color = Color.FromArgb(238, 241, 246)
         Private Shared ReadOnly ItemBorderColor As Color = Color.FromArgb(188, 197, 209)
         Private Shared ReadOnly SelectedBackColor As Color = Color.FromArgb(204, 224, 247)
         Private Shared ReadOnly SelectedBorderColor As Color = Color.FromArgb(88, 133, 184)
@@ -73,13 +73,11 @@ Public Class Form1
     Private Sub AplicarEstiloMenuPrincipal()
         MenuPrincipal.RenderMode = ToolStripRenderMode.Professional
         MenuPrincipal.Renderer = New MenuPrincipalRenderer()
-        ' Same values as MenuBackColor and ItemBackColor in MenuPrincipalRenderer. Change both
-        ' together.
-        MenuPrincipal.BackColor = Color.FromArgb(228, 231, 236)
+        MenuPrincipal.BackColor = MenuPrincipalRenderer.MenuBackColor
         MenuPrincipal.ForeColor = Color.FromArgb(32, 48, 68)
 
         For Each item As ToolStripItem In MenuPrincipal.Items
-            item.BackColor = Color.FromArgb(238, 241, 246)
+            item.BackColor = MenuPrincipalRenderer.ItemBackColor
             item.ForeColor = Color.FromArgb(32, 48, 68)
         Next
     End Sub

@@ -199,6 +199,7 @@ Public Class DanfeHtmlService
         Dim total = PrimeiroDescendente(documento, "ICMSTot")
         Dim prot = PrimeiroDescendente(documento, "infProt")
         Dim infNfe = PrimeiroDescendente(documento, "infNFe")
+        Dim tipoDocumento = ObterTipoDocumento(Valor(ide, "mod"))
 
         Return New DocumentoFiscalResumo() With {
             .CaminhoArquivo = caminhoXml,
@@ -218,8 +219,8 @@ Public Class DanfeHtmlService
             .SituacaoNFe = Valor(prot, "xMotivo"),
             .DataInclusao = File.GetLastWriteTime(caminhoXml),
             .DataInclusaoTexto = File.GetLastWriteTime(caminhoXml).ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture),
-            .TipoDocumento = ObterTipoDocumento(Valor(ide, "mod")),
-            .CaminhoPdf = ObterCaminhoPdfCatalogo(caminhoXml, ObterTipoDocumento(Valor(ide, "mod")))
+            .TipoDocumento = tipoDocumento,
+            .CaminhoPdf = ObterCaminhoPdfCatalogo(caminhoXml, tipoDocumento)
         }
     End Function
 

@@ -116,9 +116,9 @@ Public Class ConsultaTestes
                 End Sub)
 
             Dim resultado = New DistribuicaoDFeMonitor(Config()).ConsultarNovosDocumentos()
-            atendimento.Wait()
             Assert.False(resultado.Sucesso)
             Assert.Equal("A resposta do servico nao trouxe o bloco retDistDFeInt esperado.", resultado.Mensagem)
+            atendimento.Wait()
             Dim estado = New MonitorStateStore(Config()).Load()
             Assert.Equal("000000000000000", estado.UltimoNsu)
             Assert.Equal(DateTimeOffset.MinValue, estado.ProximaConsultaPermitidaEm)

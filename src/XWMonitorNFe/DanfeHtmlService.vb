@@ -136,6 +136,7 @@ Public Class DanfeHtmlService
                 Dim diretorioPdfAlvo = Path.Combine(diretorioDestinoBase, "PDF")
                 Dim nomeArquivo = Path.GetFileName(caminhoAtual)
                 Dim caminhoDestino = Path.Combine(diretorioXmlAlvo, nomeArquivo)
+                Dim nomePdf = Path.GetFileNameWithoutExtension(nomeArquivo) & ".pdf"
 
                 Directory.CreateDirectory(diretorioXmlAlvo)
                 Directory.CreateDirectory(diretorioPdfAlvo)
@@ -143,7 +144,7 @@ Public Class DanfeHtmlService
                 ' The XML's PDF is taken from the PDF folder beside its current location before the
                 ' XML moves. After the move that folder can no longer be found from the XML.
                 Dim diretorioPdfOrigem = Path.Combine(Path.GetDirectoryName(caminhoAtual), "PDF")
-                MoverPdfsLegados(diretorioPdfOrigem, diretorioPdfAlvo, Path.GetFileNameWithoutExtension(caminhoAtual) & ".pdf")
+                MoverPdfsLegados(diretorioPdfOrigem, diretorioPdfAlvo, nomePdf)
 
                 ' The case-insensitive comparison keeps an XML that is already in place from being
                 ' moved onto itself or deleted.
@@ -160,7 +161,7 @@ Public Class DanfeHtmlService
                 ' Only models 55 and 65 get a printout. caminhoDestino is used because the file at
                 ' caminhoAtual is gone by this point.
                 If modelo = "55" OrElse modelo = "65" Then
-                    Dim caminhoPdfEsperado = Path.Combine(diretorioPdfAlvo, Path.GetFileNameWithoutExtension(caminhoDestino) & ".pdf")
+                    Dim caminhoPdfEsperado = Path.Combine(diretorioPdfAlvo, nomePdf)
                     If Not File.Exists(caminhoPdfEsperado) Then
                         TentarGerarPdfDanfe(caminhoDestino)
                     End If
